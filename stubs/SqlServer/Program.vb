@@ -46,16 +46,14 @@ Module Program
         sql = Regex.Replace(sql, "\bN'", "'")
         sql = Regex.Replace(sql, "\bCONVERT\s*\(\s*(\w+(\s*\([\d\s,]*\))?)\s*,", "CONVERT('$1',", RegexOptions.IgnoreCase)
         Dim procedure = Regex.Match(sql, "\bCREATE\s+PROC(EDURE)?\s+(\w+)[\s\S]*?\bAS\b([\s\S]*)$", RegexOptions.IgnoreCase)
-        If procedure.Success Then
-            Procedures(procedure.Groups(2).Value) = procedure.Groups(3).Value
-            Return Nothing
-        End If
+        If procedure.Success Then Procedures(procedure.Groups(2).Value) = procedure.Groups(3).Value
+        If procedure.Success OrElse sql.Trim() = "" Then Return Nothing
         Dim command = Db.CreateCommand()
         command.CommandText = sql
         For Each parameter In parameters
             command.Parameters.AddWithValue(parameter.Key, parameter.Value)
         Next
-        Return If(sql.Trim() = "", Nothing, command)
+        Return command
     End Function
 
     Sub Serve(client As TcpClient)
