@@ -104,8 +104,8 @@ Module Program
         End While
         Try
             ' sp_executesql (id 10) takes the statement, its declarations, then the values.
-            Dim command = If(procedure = "10", Prepare(values(0).Value, values.Skip(2)), Prepare(Procedures(procedure), values))
-            Using reader = command.ExecuteReader()
+            Using command = If(procedure = "10", Prepare(values(0).Value, values.Skip(2)), Prepare(Procedures(procedure), values)),
+                  reader = command.ExecuteReader()
                 Dim count As Long = 0
                 If reader.FieldCount > 0 Then
                     w.Write(CByte(&H81)) : w.Write(CUShort(reader.FieldCount))
