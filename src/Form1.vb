@@ -88,11 +88,11 @@ Public Class Form1
     ''' TIMPRESORA row, yields False and nothing prints.
     ''' </summary>
     Public Function Genera(ByVal xVariable As String)
-
+        Dim con As SqlConnection = Nothing
         Try
             
             Dim sql As SqlCommand
-            Dim con As SqlConnection = New SqlConnection("Data Source=" & serv & "; Initial Catalog=" & bd & ";Persist Security Info=True ;User ID=" & usu & ";Password=" & pas & "")
+            con = New SqlConnection("Data Source=" & serv & "; Initial Catalog=" & bd & ";Persist Security Info=True ;User ID=" & usu & ";Password=" & pas & "")
             con.Open()
             sql = New SqlCommand("select * from TIMPRESORA where tCaja = @tCaja and lVineta = 1", con)
             sql.CommandType = CommandType.Text
@@ -142,6 +142,8 @@ Public Class Form1
             lGeneraE = True
         Catch ex As Exception
             lGeneraE = False
+        Finally
+            If con IsNot Nothing Then con.Dispose()
         End Try
         Return lGeneraE
     End Function
