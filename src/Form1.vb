@@ -44,12 +44,12 @@ Public Class Form1
             End If
         End If
 
-        Dim xPtrinter() As String
-        xPtrinter = GodexPrinter.GetDriverPrinter("GoDEX")
-        If Not xPtrinter Is Nothing Then
+        Dim xPrinters() As String
+        xPrinters = GodexPrinter.GetDriverPrinter("GoDEX")
+        If Not xPrinters Is Nothing Then
             Cbo_Driver.Items.Clear()
-            For i As Integer = 0 To xPtrinter.Length - 1 Step 1
-                Cbo_Driver.Items.Add(xPtrinter(i))
+            For i As Integer = 0 To xPrinters.Length - 1 Step 1
+                Cbo_Driver.Items.Add(xPrinters(i))
             Next
             If Cbo_Driver.Items.Count > 0 Then
                 Cbo_Driver.SelectedIndex = 0
